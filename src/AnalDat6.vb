@@ -1,0 +1,3 @@
+Public Class AnalDat6
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class AnalDat8
+    Inherits System.Windows.Forms.Form
+End Class

@@ -1,0 +1,3 @@
+Public Class ElMa2DCal2
+    Inherits System.Windows.Forms.Form
+End Class

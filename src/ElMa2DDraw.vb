@@ -1,0 +1,3 @@
+Public Class ElMa2DDraw
+    Inherits System.Windows.Forms.Form
+End Class

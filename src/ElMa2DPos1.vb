@@ -1,0 +1,3 @@
+Public Class ElMa2DPos1
+    Inherits System.Windows.Forms.Form
+End Class

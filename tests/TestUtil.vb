@@ -1,0 +1,58 @@
+Imports System.Collections.Generic
+Imports System.Reflection
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
+
+''' <summary>Helpers shared by the tests: closing the program's message boxes, test files.</summary>
+Friend Module TestUtil
+    ''' <summary>Path of a file shipped under tests/data.</summary>
+    Friend Function DataFile(ByVal name As String) As String
+        Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
+    End Function
+
+    ''' <summary>A new empty folder for the files a test writes.</summary>
+    Friend Function TempDir() As String
+        Dim d As String = Path.Combine(Path.GetTempPath(), "elma2d-" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(d)
+        Return d
+    End Function
+
+    ''' <summary>
+    ''' Runs act while a timer answers every message box it opens (the modal loop keeps the timer
+    ''' firing). Each box is answered with the first of answers that it offers (OK, Yes, ...).
+    ''' Returns "caption|text" of each box in order.
+    ''' </summary>
+    Friend Function Boxes(ByVal act As Action, ParamArray answers() As DialogResult) As List(Of String)
+        Dim seen As New List(Of String)
+        If answers.Length = 0 Then answers = {DialogResult.OK, DialogResult.Yes}
+        Dim tm As New Timer With {.Interval = 100}
+        AddHandler tm.Tick, Sub()
+                                For Each f As Form In Application.OpenForms
+                                    If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
+                                        Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                        Dim txt As String = If(fi Is Nothing, "", CStr(fi.GetValue(f)))
+                                        seen.Add(f.Text & "|" & txt)
+                                        For Each a As DialogResult In answers
+                                            For Each c As Control In f.Controls
+                                                Dim b As Button = TryCast(c, Button)
+                                                If b IsNot Nothing AndAlso b.DialogResult = a Then
+                                                    b.PerformClick()
+                                                    Return
+                                                End If
+                                            Next
+                                        Next
+                                        f.Close()
+                                        Return
+                                    End If
+                                Next
+                            End Sub
+        tm.Start()
+        Try
+            act()
+        Finally
+            tm.Stop()
+            tm.Dispose()
+        End Try
+        Return seen
+    End Function
+End Module
