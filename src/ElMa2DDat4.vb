@@ -263,4 +263,9 @@ Public Class ElMa2DDat4
         Call CancelTreat()
     End Sub
 
+    Private Sub DataGrid1_DataBindingComplete(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles DataGrid1.DataBindingComplete
+        ' Columns are fitted to their contents once the table is bound (sizing them while the
+        ' columns are added fails under Mono).
+        DataGrid1.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
+    End Sub
 End Class

@@ -1310,4 +1310,9 @@ BCont1:
         Close()
     End Sub
 
+    Private Sub DataGrid1_DataBindingComplete(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles DataGrid1.DataBindingComplete
+        ' Columns are fitted to their contents once the table is bound (sizing them while the
+        ' columns are added fails under Mono).
+        DataGrid1.AutoResizeColumns(DataGridViewAutoSizeColumnsMode.AllCells)
+    End Sub
 End Class

@@ -223,6 +223,7 @@ Public Class ElMa2DMenu
         ElemD1.Show()
     End Sub
     Private Sub ElMa2DMenu_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        DfilePrep()
         DirOpen = Application.StartupPath
         Dim n0, n1, n2, n3, n4, n5, n6 As String
         n0 = "２次元または軸対称体"
