@@ -762,7 +762,6 @@ Jump:
 
     ' The image is always scaled to 600x450 on the page, whatever the box size.
     gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
-    gr.Dispose()
   End Sub
 
   Private Sub ElMa2DPos6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
