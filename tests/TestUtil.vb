@@ -19,8 +19,9 @@ Friend Module TestUtil
 
     ''' <summary>
     ''' Runs act while a timer answers every message box it opens (the modal loop keeps the timer
-    ''' firing). Each box is answered with the first of answers that it offers (OK, Yes, ...).
-    ''' Returns "caption|text" of each box in order.
+    ''' firing). Each box is answered with the first of answers that it offers (OK, Yes, ...); a
+    ''' file dialog is accepted with the name the program put in it. Returns "caption|text" of each
+    ''' box in order.
     ''' </summary>
     Friend Function Boxes(ByVal act As Action, ParamArray answers() As DialogResult) As List(Of String)
         Dim seen As New List(Of String)
@@ -28,6 +29,12 @@ Friend Module TestUtil
         Dim tm As New Timer With {.Interval = 100}
         AddHandler tm.Tick, Sub()
                                 For Each f As Form In Application.OpenForms
+                                    If f.GetType().Name = "DialogForm" AndAlso f.Visible Then
+                                        ' A file dialog: accept the name the program proposed.
+                                        seen.Add(f.Text & "|")
+                                        f.AcceptButton.PerformClick()
+                                        Return
+                                    End If
                                     If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
                                         Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
                                         Dim txt As String = If(fi Is Nothing, "", CStr(fi.GetValue(f)))
