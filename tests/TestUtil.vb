@@ -1,4 +1,5 @@
 Imports System.Collections.Generic
+Imports System.Linq
 Imports System.Reflection
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -28,30 +29,30 @@ Friend Module TestUtil
         If answers.Length = 0 Then answers = {DialogResult.OK, DialogResult.Yes}
         Dim tm As New Timer With {.Interval = 100}
         AddHandler tm.Tick, Sub()
-                                For Each f As Form In Application.OpenForms
-                                    If f.GetType().Name = "DialogForm" AndAlso f.Visible Then
-                                        ' A file dialog: accept the name the program proposed.
-                                        seen.Add(f.Text & "|")
-                                        f.AcceptButton.PerformClick()
-                                        Return
-                                    End If
-                                    If f.GetType().Name = "MessageBoxForm" AndAlso f.Visible Then
-                                        Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                        Dim txt As String = If(fi Is Nothing, "", CStr(fi.GetValue(f)))
-                                        seen.Add(f.Text & "|" & txt)
-                                        For Each a As DialogResult In answers
-                                            For Each c As Control In f.Controls
-                                                Dim b As Button = TryCast(c, Button)
-                                                If b IsNot Nothing AndAlso b.DialogResult = a Then
-                                                    b.PerformClick()
-                                                    Return
-                                                End If
-                                            Next
+                                ' A message box first: a file dialog may wait under one.
+                                Dim open As Form() = Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Visible).ToArray()
+                                Dim f As Form = open.FirstOrDefault(Function(x) x.GetType().Name = "MessageBoxForm")
+                                If f IsNot Nothing Then
+                                    Dim fi As FieldInfo = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                    seen.Add(f.Text & "|" & If(fi Is Nothing, "", CStr(fi.GetValue(f))))
+                                    For Each a As DialogResult In answers
+                                        For Each b As Button In f.Controls.OfType(Of Button)()
+                                            If b.Text.Replace("&", "") = a.ToString() Then
+                                                f.BeginInvoke(New Action(AddressOf b.PerformClick))
+                                                Return
+                                            End If
                                         Next
-                                        f.Close()
-                                        Return
-                                    End If
-                                Next
+                                    Next
+                                    f.Close()
+                                    Return
+                                End If
+                                ' A file dialog: accept the name the program proposed.
+                                f = open.FirstOrDefault(Function(x) x.GetType().Name = "DialogForm")
+                                If f IsNot Nothing Then
+                                    seen.Add(f.Text & "|")
+                                    ' Clicked after this Tick returns: the click may open a box of its own.
+                                    f.BeginInvoke(New Action(AddressOf CType(f.AcceptButton, Button).PerformClick))
+                                End If
                             End Sub
         tm.Start()
         Try
