@@ -2144,11 +2144,11 @@ Module ElMa2DCom
 
         Dim k, litt, ls As Integer
 
-        ' UFileB(0) holds the file to add. If it equals slot k (2..6), slots 0..k-1 move down one
+        ' UFileB(0) holds the file to add. If it equals slot k (1..6), slots 0..k-1 move down one
         ' place, so it lands in slot 1 and overwrites the old copy. Otherwise all slots move down
         ' and slot 6 is dropped. Example: adding C to A,B,C gives C,A,B.
         litt = 0
-        For k = 2 To 6
+        For k = 1 To 6
             If UFileB(k) = UFileB(0) Then
                 For ls = k - 1 To 0 Step -1
                     UFileB(ls + 1) = UFileB(ls)
