@@ -41,7 +41,7 @@ Public Class ElMa2DMenu
     ''' Deletes element kdel and drops every node no surviving element uses, so node numbers are
     ''' renumbered densely. Node numbers in NNelem must lie in 1..Npoint.
     ''' </summary>
-    Private Sub ElemDelete(ByVal kdel As Integer)
+    Friend Sub ElemDelete(ByVal kdel As Integer)
         Dim n, m, m1, mp, mpp As Integer
         ' XP and YP hold the old coordinates because X and Y are rewritten in place below.
         Dim NP1(Npoint), NPm(Npoint) As Integer, XP(Npoint), YP(Npoint) As Single

@@ -29,4 +29,24 @@ Public Class EditTests
             Assert.Equal((X(n) - 10) / 2, t(n)(0), 3)
         Next
     End Sub
+
+    <Fact>
+    Public Sub DeleteRenumbersTheNodes()
+        Dim f As New Elem2Del1
+        RunOnCap(f, f.TextBox1, "2", f.TextBox2, "2")
+        Assert.Equal(1, KdataChange)
+        Assert.Equal(1, Nelem)
+        Assert.Equal(8, Npoint)
+        Assert.Equal({1, 2, 3, 5, 8, 7, 6, 4}, Enumerable.Range(1, 8).Select(Function(j) NNelem(1, j)))
+        Assert.Equal(1.0F, X(8))
+        Assert.Equal(1.0F, Y(8))
+    End Sub
+
+    <Fact>
+    Public Sub DeleteRefusesANumberPastTheLast()
+        Dim f As New Elem2Del1
+        Dim boxes As List(Of String) = RunOnCap(f, f.TextBox1, "2", f.TextBox2, "3")
+        Assert.Contains("入力エラー|要素番号が間違っています！", boxes)
+        Assert.Equal(2, Nelem)
+    End Sub
 End Class
