@@ -14,6 +14,23 @@ Public Class EditTests
                      End Sub)
     End Function
 
+    ''' <summary>Writes cap.dat moved by (2, 0), changed by change, to a file.</summary>
+    Private Shared Function MovedCap(ByVal change As Action) As String
+        Dim dat As String = Path.Combine(TempDir(), "add.dat")
+        DfileInputU(DataFile("cap.dat"))
+        For n As Integer = 1 To Npoint
+            X(n) = X(n) + 2
+        Next
+        change()
+        Boxes(Sub() DfileOutU(dat))
+        Return dat
+    End Function
+
+    Private Shared Function Join(ByVal dat As String) As List(Of String)
+        Dim f As New ElMa2DDat9
+        Return RunOnCap(f, f.TextBox1, dat, Nothing, Nothing)
+    End Function
+
     <Fact>
     Public Sub MoveShiftsTheModel()
         Dim f As New AnalDat8
@@ -28,6 +45,45 @@ Public Class EditTests
         For Each n As Integer In t.Keys
             Assert.Equal((X(n) - 10) / 2, t(n)(0), 3)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub JoinMergesTheSharedNodes()
+        Join(MovedCap(Sub()
+                      End Sub))
+        Assert.Equal(1, KdataChange)
+        Assert.Equal(4, Nelem)
+        Assert.Equal(23, Npoint)
+        Dim nerr As Integer = -1
+        Assert.Contains(Boxes(Sub() DataCheck(1, nerr)), Function(b) b.StartsWith("データＯＫ|"))
+        Assert.Equal(0, nerr)
+    End Sub
+
+    <Fact>
+    Public Sub JoinTakesTheNewMaterials()
+        Join(MovedCap(Sub()
+                          Nmat = 2
+                          ReDim NMdiv(2), DataMat(2, 2)
+                          DataMat(1, 1) = 5 : DataMat(2, 1) = 3
+                          NumMat(2) = 2
+                      End Sub))
+        Assert.Equal(2, Nmat)
+        Assert.Equal(2.0F, DataMat(1, 1))
+        Assert.Equal(3.0F, DataMat(2, 1))
+        Assert.Equal({1, 1, 1, 2}, NumMat.Skip(1).Take(4))
+    End Sub
+
+    <Fact>
+    Public Sub JoinRefusesAnotherKindAndKeepsTheModel()
+        Dim boxes As List(Of String) = Join(MovedCap(Sub()
+                                                         KindField = 3
+                                                         ReDim Preserve DataMat(Nmat, 3)
+                                                     End Sub))
+        Assert.Contains("ファイルエラー|問題のタイプまたは解析種類が異なります！", boxes)
+        Assert.Equal(0, KdataChange)
+        Assert.Equal(0, KindField)
+        Assert.Equal(13, Npoint)
+        Assert.Equal(2.0F, X(5))
     End Sub
 
     <Fact>
