@@ -636,11 +636,11 @@ Public Class ElMa2DCal3
                 de = 0
                 ed = 0
                 For i1 = 1 To 8
-                    de = de + Dx(i1) * Shape(i1) * TE(i1)
-                    ed = ed + Dy(i1) * Shape(i1) * TE(i1)
+                    de = de + Dx(i1) * TE(i1)
+                    ed = ed + Dy(i1) * TE(i1)
                 Next i1
-                fx = fx - qb * de
-                fy = fy - qb * ed
+                fx = fx - qb * de * Coeff
+                fy = fy - qb * ed * Coeff
             Next j
         Next i1In
     End Sub
@@ -3272,10 +3272,11 @@ Public Class ElMa2DCal3
                             If KindField < 3 Then
                                 Call RestCond(Lcomp(ib), mba, rv)
                             Else
-                                ' In the eddy-current case only the first (real) dof of the node
-                                ' gets the prescribed value; the imaginary dof stays free.
+                                ' In the eddy-current case the real dof of the node gets the
+                                ' prescribed value and the imaginary dof is held at 0.
                                 irx = Ndim * (ib - 1) + 1
                                 Call RestCondA(Lcomp(irx), mba, rv)
+                                Call RestCondA(Lcomp(irx + 1), mba, 0)
                             End If
                         End If
                     End If

@@ -392,7 +392,7 @@ Module ElMa2DCom
         ' Every node must appear in at least one element.
         For Ke = 1 To Nelem
             For k = 1 To 8
-                Kcomp(NNelem(Ke, k)) = 1
+                If NNelem(Ke, k) >= 1 And NNelem(Ke, k) <= Npoint Then Kcomp(NNelem(Ke, k)) = 1
             Next
         Next
         For i = 1 To Npoint
@@ -416,7 +416,7 @@ Module ElMa2DCom
         For Ke = 1 To Nelem
             For k = 1 To 7 Step 2
                 np = NNelem(Ke, k)
-                If Kcomp(np) = 0 Then
+                If np >= 1 AndAlso np <= Npoint AndAlso Kcomp(np) = 0 Then
                     Kcomp(np) = 1
                 End If
             Next
@@ -424,7 +424,7 @@ Module ElMa2DCom
         For Ke = 1 To Nelem
             For k = 2 To 8 Step 2
                 np = NNelem(Ke, k)
-                If Kcomp(np) > 0 Then
+                If np >= 1 AndAlso np <= Npoint AndAlso Kcomp(np) > 0 Then
                     num = num + 1
                     kl = "Error" + LTrim(Str(num))
                     abuf(num) = kl + "  節点番号" + Str(np) + "が頂点と中間節点に使われています！"
@@ -738,12 +738,12 @@ Module ElMa2DCom
         If kline(0) <> "プログラム名" Then
             MsgBox("本ソフトのUTF-8データファイルとは違います！", 0, "データエラー")
             kread.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
 
         ElseIf kline(1) <> "EleMag2D" Then
             MsgBox("データファイルが違います！", 0, "データエラー")
             kread.Close()
-            Exit Sub
+            Throw New IO.InvalidDataException(fxx)
         End If
 
         ' The title is read as a whole line, so it may contain commas. Each following header line
@@ -1508,8 +1508,8 @@ Module ElMa2DCom
 
         Dim nametop As Integer
 
-        '最初の"."より前の部分を取り出す
-        nametop = InStr(fxx, ".")
+        '最後の"."より前の部分を取り出す
+        nametop = InStrRev(fxx, ".")
         If nametop > 0 Then
             fxb = Left(fxx, nametop - 1)
         Else
@@ -1923,7 +1923,7 @@ Module ElMa2DCom
         Else
             kind = 1
             Do
-                If CInt(iz) > 0 Then Exit Do
+                If CInt(iz) > 0 Or iz = 0 Then Exit Do
                 nb = nb + 1
                 iz = iz * 10
             Loop
