@@ -32,8 +32,8 @@ Public Class ElMa2DDraw
     ipat = KspecR
     If InitFlag = 0 Then
       AxisCheck(ipat, KE1, KE2, 1.2, XaxisMin, XaxisMax, YaxisMin, YaxisMax)
-      LabBuf = "構造図      " & Choose(KindField + 1, "静電界", "静磁界（電流なし）", _
-        "静磁界（電流有り）", "準定常電磁界（渦電流）")
+      LabBuf = "構造図      " & CStr(Choose(KindField + 1, "静電界", "静磁界（電流なし）", _
+        "静磁界（電流有り）", "準定常電磁界（渦電流）"))
       Label1.Text = Title & vbCrLf & LabBuf
     End If
     DrawScale(Kaxis, gr.DpiX, gr.DpiY, Xupper - Xlower, Yupper - Ylower, XaxisMin, XaxisMax, YaxisMin, YaxisMax)

@@ -3,13 +3,14 @@ Imports System.Linq
 
 ''' <summary>The menu's own jobs: options, data check, post-processing of the report, end.</summary>
 Public Class MenuTests
-    ''' <summary>Calculates a copy of cap.dat and opens ElMa2DPost for a post job as the menu does.</summary>
-    Private Shared Function Post(ByVal kind As Integer, ParamArray answers() As DialogResult) As List(Of String)
+    ''' <summary>Calculates dat (a copy of cap.dat when Nothing) and opens ElMa2DPost for a post job as the menu does.</summary>
+    Friend Shared Function Post(ByVal kind As Integer, ByVal dat As String, ParamArray answers() As DialogResult) As List(Of String)
         Dim m As New ElMa2DMenu
         m.Show()
-        Dim d As String = TempDir()
-        Dim dat As String = Path.Combine(d, "cap.dat")
-        File.Copy(DataFile("cap.dat"), dat)
+        If dat Is Nothing Then
+            dat = Path.Combine(TempDir(), "cap.dat")
+            File.Copy(DataFile("cap.dat"), dat)
+        End If
         CalcTests.RunCalc(dat)
         KindPost = kind
         Dim p As New ElMa2DPost
@@ -48,7 +49,7 @@ Public Class MenuTests
 
     <Fact>
     Public Sub MainValuesAreShownAndCopied()
-        Dim b As String = Post(4, DialogResult.Yes).Last()
+        Dim b As String = Post(4, Nothing, DialogResult.Yes).Last()
         Assert.StartsWith("解析結果の主要値表示|capacitor test", b)
         Assert.Contains("＜最大値データ＞", b)
         Assert.Contains("＜最大値データ＞", Clipboard.GetText())
@@ -56,7 +57,7 @@ Public Class MenuTests
 
     <Fact>
     Public Sub RoundedCopyReplacesTheReport()
-        Dim b As List(Of String) = Post(3)
+        Dim b As List(Of String) = Post(3, Nothing)
         Assert.Equal("ファイル出力理完了|端数処理した解析結果のファイル出力が終了しました。", b.Last())
         Dim t As Dictionary(Of Integer, Double()) = CalcTests.NodeTable(Path.ChangeExtension(Fm, ".rep"))
         Assert.Equal(13, t.Count)

@@ -55,31 +55,7 @@ Public Class SlipTests
     Public Sub RoundingEndsForZeroEddyColumn()
         ' A coil without conductor: the eddy-current maximum is 0.
         Dim dat As String = Model("eddy.dat", "0.3183099,    0", "0,    1")
-        Dim rep As String = Path.ChangeExtension(dat, ".rep")
-        CalcTests.RunCalc(dat)
-        KindPost = 3
-        Dim f As New ElMa2DPost
-        ' The save dialog is accepted with its proposed name, the report itself (Mono's overwrite
-        ' prompt, opened from a timer, would not wait for an answer).
-        Dim tm As New Timer With {.Interval = 200}
-        AddHandler tm.Tick, Sub()
-                                For Each d As Form In Application.OpenForms
-                                    If d.GetType().Name = "DialogForm" Then
-                                        tm.Stop()
-                                        f.SaveFileDialog1.OverwritePrompt = False
-                                        d.AcceptButton.PerformClick()
-                                        Exit For
-                                    End If
-                                Next
-                            End Sub
-        tm.Start()
-        Dim b As List(Of String) = Boxes(Sub()
-                                             f.Show()
-                                             f.TextBox1.Text = dat
-                                             f.TextBox2.Text = rep
-                                             f.Button1.PerformClick()
-                                         End Sub)
-        tm.Stop()
+        Dim b As List(Of String) = MenuTests.Post(3, dat)
         Assert.Contains(b, Function(s) s.StartsWith("ファイル出力理完了|"))
     End Sub
 
