@@ -20,7 +20,7 @@ Public Class PrintTests
         post.Button1.PerformClick()
         Dim plot As ElMa2DPos6 = Application.OpenForms.OfType(Of ElMa2DPos6)().Single()
         Application.DoEvents()
-        Dim pdfDir As String = Path.Combine(Environment.GetEnvironmentVariable("HOME"), "PDF")
+        Dim pdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim before As DateTime = DateTime.Now.AddSeconds(-1)
         plot.Button1.PerformClick()
         Dim pdf As String = Nothing
