@@ -21,8 +21,7 @@ Public Class ElMa2DDat9
         If msg = "" And (Ntype <> nt Or KindField <> kf) Then
             msg = "問題のタイプまたは解析種類が異なります！"
         End If
-        ' X is still the model's array when DfileInputU refused the file with its own message.
-        Dim join As Boolean = (msg = "" And X IsNot x0)
+        Dim join As Boolean = (msg = "")
         Dim i, j, k, na As Integer
         If join Then
             ' An added node on an existing node (within 1/100000 of the model size) takes its
