@@ -91,6 +91,32 @@ Public Class ElMa2DMenu
             End If
         Next
         Nelem = Nelem - 1
+        ' Fixed-node, flux and load entries take the new node numbers; an entry on a dropped node
+        ' is dropped and the rest move down in their order.
+        m = 0
+        For n = 1 To Nbound
+            If NPm(Nrest(n)) > 0 Then
+                m = m + 1 : Nrest(m) = NPm(Nrest(n)) : Jrest(m) = Jrest(n) : Vrest(m) = Vrest(n)
+            End If
+        Next
+        Nbound = m : Nboundb = m
+        m = 0
+        For n = 1 To Nflux
+            If NPm(Kpflux(n, 1)) > 0 And NPm(Kpflux(n, 2)) > 0 And NPm(Kpflux(n, 3)) > 0 Then
+                m = m + 1 : Pnorm(m) = Pnorm(n)
+                For mp = 1 To 3
+                    Kpflux(m, mp) = NPm(Kpflux(n, mp))
+                Next
+            End If
+        Next
+        Nflux = m : Nfluxb = m
+        m = 0
+        For n = 1 To NelecP
+            If NPm(KelecP(n)) > 0 Then
+                m = m + 1 : KelecP(m) = NPm(KelecP(n)) : QelecP(m) = QelecP(n)
+            End If
+        Next
+        NelecP = m : NelecPb = m
     End Sub
     ''' <summary>
     ''' Messages are read from abuf(1) to abuf(num); when num is 0, only the abort note or an empty

@@ -99,6 +99,21 @@ Public Class EditTests
     End Sub
 
     <Fact>
+    Public Sub DeleteKeepsTheFixedNodesOnTheirPlaces()
+        Dim f As New Elem2Del1
+        RunOnCap(f, f.TextBox1, "1", f.TextBox2, "1")
+        Assert.Equal(3, Nbound)
+        Assert.Equal(3, Nboundb)
+        For i As Integer = 1 To 3
+            Assert.Equal(2.0F, X(Nrest(i)))
+            Assert.Equal(1.0F, Vrest(i))
+        Next
+        Dim nerr As Integer = -1
+        Assert.Contains(Boxes(Sub() DataCheck(1, nerr)), Function(b) b.StartsWith("データＯＫ|"))
+        Assert.Equal(0, nerr)
+    End Sub
+
+    <Fact>
     Public Sub DeleteRefusesANumberPastTheLast()
         Dim f As New Elem2Del1
         Dim boxes As List(Of String) = RunOnCap(f, f.TextBox1, "2", f.TextBox2, "3")
