@@ -1385,12 +1385,13 @@ Public Class ElMa2DCal3
             dydb = dydb + Dt(i) * YE(i)
         Next i
         dj = dxda * dydb - dxdb * dyda
-        ' A determinant <= 0 means a folded element or nodes not in counterclockwise order; End
-        ' stops the program.
+        ' A determinant <= 0 means a folded element or nodes not in counterclockwise order; the
+        ' report is closed, so what it holds is kept, and End stops the program.
         If dj <= 0 Then
             Dim ms As String = "計算実行エラー"
             MsgBox("要素" & LTrim(Str(ie)) & "（ガウス点" & LTrim(Str(kg)) & _
             "）でヤコビアン面積が負か０になりました。", vbOKOnly, ms)
+            SwK.Close()
             End
         End If
 
@@ -2751,6 +2752,7 @@ Public Class ElMa2DCal3
             If Math.Abs(dg) < d4 Then
                 a = "ｿﾙﾊﾞｰ1Aでﾋﾟﾎﾞｯﾄが0になりました！"
                 MsgBox(a, , "計算エラー")
+                SwK.Close()
                 End
             End If
             lc = jc + mh - 1
@@ -2859,6 +2861,7 @@ Public Class ElMa2DCal3
             If Tk(nd) <= 0 Then
                 a = "ｿﾙﾊﾞｰ2でﾋﾟﾎﾞｯﾄが0以下になりました！"
                 MsgBox(a, , "計算エラー")
+                SwK.Close()
                 End
             End If
 
@@ -2923,6 +2926,7 @@ Public Class ElMa2DCal3
             If Math.Abs(d1) < d4 Then
                 a = "ｿﾙﾊﾞｰ2Aでﾋﾟﾎﾞｯﾄが0になりました！"
                 MsgBox(a, , "計算エラー")
+                SwK.Close()
                 End
             End If
 
@@ -2975,6 +2979,7 @@ Public Class ElMa2DCal3
         Next k
         If l = 0 Then
             MsgBox("材料番号" & Str(kmat) & "の物性区分をオーバーしました！", , "計算エラー")
+            SwK.Close()
             End
         End If
 

@@ -273,6 +273,7 @@ Module ElMa2DCom
             Case 1
                 gr.DrawLine(pen, Xlower, Ylower, Xupper, Ylower)
         End Select
+        pen.Dispose()
 
     End Sub
     '----------------------------------------------------------------
@@ -1201,6 +1202,7 @@ Module ElMa2DCom
         gr.DrawString(aa, font, Brushes.White, xa, ya)
         '本体部分
         gr.DrawString(aa, font, Brushes.Purple, xb, yb)
+        font.Dispose()
 
     End Sub
     '----------------------------------------------------------------
@@ -1868,6 +1870,7 @@ Module ElMa2DCom
         If kind > 0 Then
             gr.DrawPolygon(System.Drawing.Pens.Black, pt)
         End If
+        brs.Dispose()
 
     End Sub
     '----------------------------------------------------------------

@@ -566,6 +566,9 @@ Public Class ElMa2DDat1
             ElMa2DCom.Ndim = CInt(2)
             ElMa2DCom.Mprop = CInt(3)
             ReDim ElMa2DCom.DataMat(ElMa2DCom.Nmat, ElMa2DCom.Mprop)
+            ' Kind 3 allows only automatic boundaries (see RadioButton6_Click).
+            ElMa2DCom.KindBound = 0
+            RadioButton5.Checked = True
 
             ' add 2004/09/03
             If ElMa2DCom.Ntype = CInt(2) Then

@@ -750,6 +750,23 @@ Public Class ElMa2DDat2
                 NN = NelecP - 1
                 MM = 2
         End Select
+        If NN + 1 < Dtx.Rows.Count Then
+            ' The Store removed rows marked -1 (stages 3 to 5, marked in column 1): the paste
+            ' origin moves up past those above it, and the grid is rebuilt from the compacted
+            ' arrays, so that the snapshot and the paste below use the same rows as the arrays.
+            For I = 0 To Jd - 1
+                If Val(Dtx.Rows(I).Item(1)) < 0 Then Inum = Inum - 1
+            Next I
+            Jd = Inum
+            Select Case KStage
+                Case Is = 3
+                    BDatDisp()
+                Case Is = 4
+                    HDatDisp()
+                Case Is = 5
+                    FDatDisp()
+            End Select
+        End If
         ' NN is the last 0-based row and MM the last data column. Column 0, the row number, is
         ' skipped.
         ReDim DataBuf(MM, NN)       'コピー先に合わせて配列の大きさを再設定
@@ -1092,7 +1109,7 @@ Public Class ElMa2DDat2
                 Try
                     Ibuff = InputBox(Inibuf, "材料番号の一括設定")
                     ' InputBox returns an empty string on Cancel. That leaves the routine at once,
-                    ' without the redisplay at the end.
+                    ' without the redisplay at the end; the grid already shows the ranges set.
                     If Ibuff = "" Then Exit Sub Else Ic1 = Val(Ibuff)
                 Catch
                     Exit Do
@@ -1129,12 +1146,18 @@ Public Class ElMa2DDat2
                 End If
                 For J = Ic1 To Isep
                     NumMat(J) = Ic3
+                    ' The grid follows at once, so a later Cancel or refused entry, which leaves
+                    ' without the redisplay, cannot have Set store the old numbers back.
+                    Dtx.Rows(J - 1).Item(1) = Str(Ic3)
                 Next J
+                KdataChange = 1
                 I = 1
             Loop
             Ic1 = Isep
         ElseIf KStage = 1 Then     '節点データの場合は一括定数掛算
-            ' Both X and Y are scaled. Example: factor 0.001 turns 1500 into 1.5.
+            ' Both X and Y are scaled. Example: factor 0.001 turns 1500 into 1.5. The grid is stored
+            ' first, so edits typed there are scaled too and not lost by the redisplay.
+            PDatStore()
             Inibuf = "座標値に一括掛算する定数値を入力してください。"
             Try
                 Ibuff = InputBox(Inibuf, "一括定数掛算")
@@ -1179,9 +1202,11 @@ Public Class ElMa2DDat2
                     Inibuf = Comment & Name2
                 End If
                 Inibuf = Inibuf & Crlf
+                ' Cancel ends the prompts like -1, so the copies made so far, and the rows the
+                ' Store above may have removed, reach the grid through the redisplay below.
                 Try
                     Ibuff = InputBox(Inibuf, "一括コピー")
-                    If Ibuff = "" Then Exit Sub Else Ic1 = Val(Ibuff)
+                    If Ibuff = "" Then Exit Do Else Ic1 = Val(Ibuff)
                 Catch
                     Exit Do
                 End Try
@@ -1189,14 +1214,14 @@ Public Class ElMa2DDat2
                 Inibuf = "次に、コピー先の開始" & Code & "を入力してください。"
                 Try
                     Ibuff = InputBox(Inibuf, "一括コピー")
-                    If Ibuff = "" Then Exit Sub Else Isep = Val(Ibuff)
+                    If Ibuff = "" Then Exit Do Else Isep = Val(Ibuff)
                 Catch
                     Exit Do
                 End Try
                 Inibuf = "最後に、コピー先の終了" & Code & "を入力してください。"
                 Try
                     Ibuff = InputBox(Inibuf, "一括コピー")
-                    If Ibuff = "" Then Exit Sub Else Ic3 = Val(Ibuff)
+                    If Ibuff = "" Then Exit Do Else Ic3 = Val(Ibuff)
                 Catch
                     Exit Do
                 End Try
@@ -1247,6 +1272,9 @@ Public Class ElMa2DDat2
         ' Scrolls to the start row of the last range (0-based). Jnum keeps the current horizontal
         ' scroll.
         Inum = Isep - 1        ' 対象基点の位置を保存
+        ' No range (-1 or Cancel at the first prompt) or a refused copy range outside the table
+        ' scrolls to the top instead.
+        If Isep < 1 Or (KStage > 2 And Isep > Kopt) Then Inum = 0
         Jnum = DataGrid1.FirstDisplayedScrollingColumnIndex
         Select Case KStage
             Case Is = 0     '要素データの場合
@@ -1286,8 +1314,10 @@ Public Class ElMa2DDat2
 
     Private Sub DataGrid1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGrid1.KeyDown
         'キーダウンイベントの処理
-        If (e.Modifiers And Keys.Control) = Keys.Control AndAlso e.KeyCode = Keys.V Then
-            ' Ctrl+V takes the same path as the paste button.
+        If (e.Modifiers And Keys.Control) = Keys.Control AndAlso e.KeyCode = Keys.V AndAlso Button5.Enabled Then
+            ' Ctrl+V takes the same path as the paste button, and only where that button is
+            ' offered: the segment-count table has none, since PasteTreat handles the material
+            ' table there.
             PasteTreat()
         End If
         ' Any key, or a mouse release below, marks the table as changed, so Set nearly always

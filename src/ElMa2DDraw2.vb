@@ -428,7 +428,7 @@ BCont1:
 
     End Sub
     '-----------------------------------------------------------------------------------------------------
-    Private Sub EDatStore()
+    Private Sub EDatStore(ByRef kh As Integer)
         '-----------------------------------------------------------------------------------------------------
         Dim m, mat, m1 As Integer
 
@@ -438,6 +438,14 @@ BCont1:
         ' existing rows; the new rows start at zero. For example, Nmat 3 with input 5 adds rows 4
         ' and 5.
         mat = Val(Dtx.Rows(0).Item(1))
+        ' As in EDatStoreS, material 0 (also from blank or non-numeric input) is refused and kh =
+        ' -1 keeps the dialog open.
+        kh = 0
+        If (mat = 0) Then
+            MsgBox("材料番号が間違っています！", MsgBoxStyle.OkOnly, "入力エラー")
+            kh = -1
+            Return
+        End If
         ElMa2DCom.NumMat(m) = mat
         If (ElMa2DCom.NumMat(m) > ElMa2DCom.Nmat) Then
             m1 = ElMa2DCom.NumMat(m)
@@ -559,8 +567,8 @@ BCont1:
         End If
         '-----
         Label5.Text = ""
-        Label4.Text = ""
-        Label3.Visible = False
+        Label3.Text = ""
+        Label4.Visible = False
         '
         Dta.MinimumCapacity = 1
         Dta.Columns.Add(ss, GetType(String))
@@ -1198,9 +1206,13 @@ BCont1:
             ' Dispatches on KmouseDset. KDrawDatMod 0 stores the single-element grid, and any
             ' other value applies the bulk row. KmouseDchange = 1 is set on this path and by
             ' Button3, never on cancel.
+            Dim kh As Integer
             Select Case ElMa2DCom.KmouseDset
                 Case 1
-                    Call EDatStore()
+                    Call EDatStore(kh)
+                    If (kh < 0) Then
+                        Exit Sub
+                    End If
                 Case 2
                     Call BDatStore()
                 Case 3

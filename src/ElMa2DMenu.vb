@@ -134,8 +134,12 @@ Public Class ElMa2DMenu
         MsgBox(ebuf, MsgBoxStyle.OkOnly, "データエラー")
     End Sub
     Private Sub UFileBOpen(ByVal i As Integer)
-        ' Fm is set before the form opens so the form reads the chosen file. Unlike MenuFile0,
-        ' this path does not call DataStoreCheck.
+        ' As in MenuFile0, DataStoreCheck first asks whether unsaved changes may be dropped; its
+        ' message names the current Fm. Fm is then set before the form opens so the form reads
+        ' the chosen file.
+        Dim kcheck As Integer
+        DataStoreCheck(kcheck)
+        If kcheck = 7 Then Exit Sub
         Fm = UFileB(i)
         InOut = 0
         Dim FPreB As New AnalDat6

@@ -357,7 +357,9 @@ Public Class ElMa2DPos1
     ScreenSet()
 
     DrawAreaSet()
+    ' Clearing InitFlag makes DrawExecute recompute the axis range for the new size.
     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+    InitFlag = 0
     InitDrawExe()
   End Sub
 
@@ -370,6 +372,7 @@ Public Class ElMa2DPos1
         If e.X > 0 And e.Y > 0 _
         And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
           Xmb = e.X : Ymb = e.Y
+          Xm0 = Xmb : Ym0 = Ymb
           Xmouse(1) = Xmb : Ymouse(1) = Ymb
           KmouseDrag = 1
         End If
@@ -377,7 +380,7 @@ Public Class ElMa2DPos1
       Case Windows.Forms.MouseButtons.Middle
         If e.X > 0 And e.Y > 0 _
         And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-          Xm0 = e.X : Ym0 = e.Y
+          Xm0 = e.X : Ym0 = e.Y : Xm1 = e.X : Ym1 = e.Y
         End If
       Case Windows.Forms.MouseButtons.Right
         '右ボタン　節点の値の表示
@@ -414,6 +417,9 @@ Public Class ElMa2DPos1
           KmouseDrag = 1
         End If
         Xmb = e.X : Ymb = e.Y
+        ' The rectangle spans from the press point (Xm0, Ym0) to this point, and the corners are
+        ' ordered so that index 1 is the top-left corner.
+        Xmouse(1) = Xm0 : Ymouse(1) = Ym0
         Xmouse(2) = Xmb : Ymouse(2) = Ymb
         If Xmouse(1) > Xmouse(2) Then
           IntDammy = Xmouse(1)
@@ -516,6 +522,7 @@ Public Class ElMa2DPos1
       KmouseDrag = 0
 
     ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
+      ' Xm1 and Ym1 hold the last point that passed the 5-pixel threshold, or the press point.
       Xmove = Xmove + Xm1 - Xm0
       Ymove = Ymove + Ym1 - Ym0
     End If

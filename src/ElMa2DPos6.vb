@@ -25,10 +25,11 @@ Public Class ElMa2DPos6
     Dim sLine, BufArr(), BufTui, BufTvi As String
     Dim ip, nt1, nt2 As Integer
 
-    ' The file must contain this marker line. The line that follows it is skipped, and each of the
-    ' next Npoint lines holds one node.
+    ' The file must contain this marker line; a file that ends without it is closed and refused.
+    ' The line that follows it is skipped, and each of the next Npoint lines holds one node.
     Do
       sLine = sRead.ReadLine
+      If sLine Is Nothing Then sRead.Close() : Throw New IO.InvalidDataException(fxx)
     Loop Until sLine = "＊＊ 節点の計算出力 ＊＊"
 
     sLine = sRead.ReadLine
@@ -268,6 +269,7 @@ Public Class ElMa2DPos6
     Dkm = MDs & Dkm0 & Dkm1
 
     DrawNodeVar(gr, Dkm, Rcx, Rcy)
+    Pen.Dispose()
   End Sub
 
   Private Sub ReDrawExe()
@@ -492,6 +494,8 @@ Jump:
     For i = 1 To Nelem
       KdrawElem(i) = 1
     Next
+    ' The full view ends a mouse zoom (KspecR -1), so the centre line shows again.
+    KspecR = 0
     InitFlag = 0
     InitDrawExe()
   End Sub
@@ -528,8 +532,10 @@ Jump:
 
 
     DrawAreaSet()
-    ' The bitmap must be recreated to match the new box size after DrawAreaSet.
+    ' The bitmap must be recreated to match the new box size after DrawAreaSet, and clearing
+    ' InitFlag makes DrawExecute recompute the axis range for that size.
     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
+    InitFlag = 0
     InitDrawExe()
   End Sub
 
@@ -542,6 +548,7 @@ Jump:
         If e.X > 0 And e.Y > 0 _
         And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
           Xmb = e.X : Ymb = e.Y
+          Xm0 = Xmb : Ym0 = Ymb
           Xmouse(1) = Xmb : Ymouse(1) = Ymb
           KmouseDrag = 1
         End If
@@ -549,7 +556,7 @@ Jump:
       Case Windows.Forms.MouseButtons.Middle
         If e.X > 0 And e.Y > 0 _
         And e.X < PictureBox1.Width And e.Y < PictureBox1.Height Then
-          Xm0 = e.X : Ym0 = e.Y
+          Xm0 = e.X : Ym0 = e.Y : Xm1 = e.X : Ym1 = e.Y
         End If
       Case Windows.Forms.MouseButtons.Right
         '右ボタン　節点のベクトル値表示
@@ -586,8 +593,10 @@ Jump:
           KmouseDrag = 1
         End If
         Xmb = e.X : Ymb = e.Y
+        ' The rectangle spans from the press point (Xm0, Ym0) to this point, and the corners are
+        ' ordered so that index 1 is the top-left corner.
+        Xmouse(1) = Xm0 : Ymouse(1) = Ym0
         Xmouse(2) = Xmb : Ymouse(2) = Ymb
-        ' The corners are ordered so that index 1 is the top-left corner.
         If Xmouse(1) > Xmouse(2) Then
           IntDammy = Xmouse(1)
           Xmouse(1) = Xmouse(2)
@@ -700,7 +709,7 @@ Jump:
 
     ElseIf e.Button = Windows.Forms.MouseButtons.Middle Then
       ' Xm1 and Ym1 hold the last point that passed the 5-pixel threshold, not necessarily the
-      ' release point.
+      ' release point; without such a point they hold the press point, and nothing moves.
       Xmove = Xmove + Xm1 - Xm0
       Ymove = Ymove + Ym1 - Ym0
     End If
@@ -762,6 +771,7 @@ Jump:
 
     ' The image is always scaled to 600x450 on the page, whatever the box size.
     gr.DrawImage(PictureBox1.Image, 20, 80, 600, 450)
+    fnt.Dispose() : fnt1.Dispose() : brs.Dispose()
   End Sub
 
   Private Sub ElMa2DPos6_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles Me.KeyPress
@@ -783,7 +793,14 @@ Jump:
       PictureBox1.Size = New System.Drawing.Size(600, 450)
     End If
 
-    CfileInput1U(Fy)
+    Try
+      CfileInput1U(Fy)
+    Catch
+      ' A result file without the node block is refused, and the plot closes.
+      MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+      Me.Close()
+      Exit Sub
+    End Try
 
     Label1.Text = Title
 
@@ -828,6 +845,7 @@ Jump:
 
       ' Clearing InitFlag makes DrawExecute recompute the axis range for the new size.
       InitFlag = 0
+      PicImage.Dispose()
       PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
 
       PictureBox1.Image = PicImage

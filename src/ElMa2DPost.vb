@@ -25,9 +25,11 @@ Public Class ElMa2DPost
 
         CalcRes = Title
 
-        ' The file must contain this marker line, or the loop keeps reading past the end.
+        ' The file must contain this marker line; a file that ends without it is closed and
+        ' refused.
         Do
             buf = DataRead.ReadLine
+            If buf Is Nothing Then DataRead.Close() : Throw New IO.InvalidDataException(Fy)
         Loop Until buf = "＜最大値データ＞"
         CalcRes = CalcRes & Cr & buf
         Select Case KindField
@@ -89,6 +91,7 @@ Public Class ElMa2DPost
         '最大値の読み込み
         Do
             buf = DataRead.ReadLine
+            If buf Is Nothing Then DataRead.Close() : Throw New IO.InvalidDataException(Fy)
         Loop Until buf = "＜最大値データ＞"
 
         ' Two lines after the marker are skipped before the value rows.
@@ -171,6 +174,7 @@ Public Class ElMa2DPost
 
         Do
             buf = Data1.ReadLine
+            If buf Is Nothing Then Data1.Close() : DataW.Close() : Throw New IO.InvalidDataException(fyy)
             DataW.WriteLine(buf)
         Loop Until buf = "＊＊ 節点の計算出力 ＊＊"
         buf = Data1.ReadLine
@@ -354,9 +358,21 @@ Public Class ElMa2DPost
                 Dim MyForm As New ElMa2DPos6
                 MyForm.Show()
             Case 3
-                Call ResDataTreat()
+                ' A result file without its marker lines, or with a row that does not parse, is
+                ' refused here, and the dialog stays open like the error paths above.
+                Try
+                    Call ResDataTreat()
+                Catch
+                    MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                    Exit Sub
+                End Try
             Case 4
-                Call ResDataKeyDispU()
+                Try
+                    Call ResDataKeyDispU()
+                Catch
+                    MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+                    Exit Sub
+                End Try
         End Select
 
         ' The dialog closes after dispatch; the error paths above exit early and keep it open.
