@@ -357,9 +357,7 @@ Public Class ElMa2DPos1
     ScreenSet()
 
     DrawAreaSet()
-    ' Clearing InitFlag makes DrawExecute recompute the axis range for the new size.
     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
-    InitFlag = 0
     InitDrawExe()
   End Sub
 

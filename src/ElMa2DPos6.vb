@@ -532,10 +532,8 @@ Jump:
 
 
     DrawAreaSet()
-    ' The bitmap must be recreated to match the new box size after DrawAreaSet, and clearing
-    ' InitFlag makes DrawExecute recompute the axis range for that size.
+    ' The bitmap must be recreated to match the new box size after DrawAreaSet.
     PicImage = New Bitmap(PictureBox1.Width, PictureBox1.Height)
-    InitFlag = 0
     InitDrawExe()
   End Sub
 

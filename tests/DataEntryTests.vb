@@ -17,6 +17,101 @@ Public Class DataEntryTests
         Return Application.OpenForms.OfType(Of ElMa2DDat2)().LastOrDefault()
     End Function
 
+    ''' <summary>Opens ElMa2DDat2 on a data file at the element (0), node (1) or material (2) table.</summary>
+    Private Shared Function Open(ByVal dat As String, ByVal stage As Integer) As ElMa2DDat2
+        DfileInputU(DataFile(dat))
+        KdataChange = 0
+        Koption(2) = If(stage = 0, 1, 0) : Koption(3) = If(stage = 1, 1, 0)
+        Dim f As New ElMa2DDat2
+        f.Show()
+        Return f
+    End Function
+
+    ''' <summary>A key pressed in the grid.</summary>
+    Private Shared Sub Key(ByVal f As ElMa2DDat2, ByVal k As Keys)
+        f.GetType().GetMethod("DataGrid1_KeyDown", BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(f, {f.DataGrid1, New KeyEventArgs(k)})
+    End Sub
+
+    <Fact>
+    Public Sub CtrlVLeavesTheSegmentCountTableAlone()
+        Dim f As ElMa2DDat2 = Open("bh2.dat", 2)
+        Dim mu As Single = DataMat(1, 1)
+        Clipboard.SetText("7")
+        f.DataGrid1.CurrentCell = f.DataGrid1(1, 0)
+        Key(f, Keys.Control Or Keys.V)
+        Assert.Equal(mu, DataMat(1, 1))
+        Assert.Equal("物性区分数", f.DataGrid1.Columns(1).HeaderText)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub PasteBelowADeletedRowLandsOnTheRowShownAndUndoes()
+        Dim f As ElMa2DDat2 = Open("cap.dat", 2)
+        f.Button1.PerformClick()
+        ' The constraint table: node 1 is deleted, then 7 pasted as the value of node 9.
+        f.DataGrid1.Rows(0).Cells(1).Value = "-1"
+        f.DataGrid1.EndEdit()
+        f.DataGrid1.CurrentCell = f.DataGrid1(3, 2)
+        Clipboard.SetText("7")
+        f.Button5.PerformClick()
+        Assert.Equal({0, 6, 9, 5, 8, 13}, Nrest)
+        Assert.Equal({0, 0, 7, 1, 1, 1}, Vrest)
+        f.Button6.PerformClick()
+        Assert.Equal({0, 6, 9, 5, 8, 13}, Nrest)
+        Assert.Equal({0, 0, 0, 1, 1, 1}, Vrest)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub BulkMaterialEndedAtOnceKeepsTheTable()
+        Dim f As ElMa2DDat2 = Open("cap.dat", 0)
+        Inputs.Enqueue("-1")
+        Boxes(Sub() f.Button3.PerformClick())
+        Assert.Equal(0, f.DataGrid1.FirstDisplayedScrollingRowIndex)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub BulkMaterialSurvivesACancelAndSet()
+        Dim f As ElMa2DDat2 = Open("cap.dat", 0)
+        Nmat = 2
+        ReDim DataMat(2, 2)
+        Key(f, Keys.Enter)
+        For Each t As String In {"1", "2", "2", Nothing}
+            Inputs.Enqueue(t)
+        Next
+        Boxes(Sub() f.Button3.PerformClick())
+        f.Button1.PerformClick()
+        Assert.Equal({0, 2, 2}, NumMat)
+        Assert.Equal(1, KdataChange)
+        Application.OpenForms.OfType(Of ElMa2DDat2)().Last().Close()
+    End Sub
+
+    <Fact>
+    Public Sub ScalingKeepsTheTypedCoordinates()
+        Dim f As ElMa2DDat2 = Open("cap.dat", 1)
+        f.DataGrid1.Rows(4).Cells(1).Value = "3"
+        f.DataGrid1.EndEdit()
+        Inputs.Enqueue("2")
+        Boxes(Sub() f.Button3.PerformClick())
+        Assert.Equal(6.0F, X(5))
+        Assert.Equal(1.0F, X(2))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EddyKindTakesTheAutomaticBoundary()
+        DfileInputU(DataFile("cap.dat"))
+        Dim d1 As New ElMa2DDat1
+        d1.Show()
+        Assert.True(d1.RadioButton6.Checked)
+        d1.RadioButton4.PerformClick()
+        Assert.Equal(0, KindBound)
+        Assert.True(d1.RadioButton5.Checked)
+        d1.Close()
+    End Sub
+
     <Fact>
     Public Sub NewModelIsTypedThroughTheTables()
         Mprop = 0 : Ndim = 0

@@ -1,13 +1,6 @@
 Imports System.Collections.Generic
-Imports System.Reflection
 
 Public Class DrawTests
-    ''' <summary>Raises a left-button mouse event (MouseDown, MouseMove, MouseUp) on the picture.</summary>
-    Private Shared Sub Mouse(ByVal f As ElMa2DDraw, ByVal ev As String, ByVal px As Single, ByVal py As Single)
-        GetType(Control).GetMethod("On" & ev, BindingFlags.NonPublic Or BindingFlags.Instance) _
-            .Invoke(f.PictureBox1, {New MouseEventArgs(MouseButtons.Left, 1, CInt(px), CInt(py), 0)})
-    End Sub
-
     <Fact>
     Public Sub RectangleOverLeftEdgeAddsFixedNodes()
         DfileInputU(DataFile("cap.dat"))
@@ -39,9 +32,9 @@ Public Class DrawTests
                             End Sub
         tm.Start()
         Dim seen As List(Of String) = Boxes(Sub()
-                                                Mouse(f, "MouseDown", x9 - 10, y9 - 10)
-                                                Mouse(f, "MouseMove", x1 + 10, y1 + 10)
-                                                Mouse(f, "MouseUp", x1 + 10, y1 + 10)
+                                                Mouse(f.PictureBox1, "MouseDown", x9 - 10, y9 - 10)
+                                                Mouse(f.PictureBox1, "MouseMove", x1 + 10, y1 + 10)
+                                                Mouse(f.PictureBox1, "MouseUp", x1 + 10, y1 + 10)
                                             End Sub)
         tm.Dispose()
         f.Close()

@@ -12,6 +12,11 @@ Public Class MenuTests
             File.Copy(DataFile("cap.dat"), dat)
         End If
         CalcTests.RunCalc(dat)
+        Return OpenPost(kind, dat, answers)
+    End Function
+
+    ''' <summary>Opens ElMa2DPost for a post job on dat and its report, as the menu does.</summary>
+    Friend Shared Function OpenPost(ByVal kind As Integer, ByVal dat As String, ParamArray answers() As DialogResult) As List(Of String)
         KindPost = kind
         Dim p As New ElMa2DPost
         Return Boxes(Sub()
@@ -62,6 +67,30 @@ Public Class MenuTests
         Dim t As Dictionary(Of Integer, Double()) = CalcTests.NodeTable(Path.ChangeExtension(Fm, ".rep"))
         Assert.Equal(13, t.Count)
         Assert.Equal(0.5, t(7)(0), 4)
+    End Sub
+
+    ''' <summary>A report without its marker lines (here a copy of the data file) is refused by each post job.</summary>
+    <Theory>
+    <InlineData(2)>
+    <InlineData(3)>
+    <InlineData(4)>
+    Public Sub ReportWithoutMarkersIsRefused(ByVal kind As Integer)
+        Dim dat As String = Path.Combine(TempDir(), "cap.dat")
+        File.Copy(DataFile("cap.dat"), dat)
+        File.Copy(dat, Path.ChangeExtension(dat, ".rep"))
+        Assert.Equal({"ファイルエラー|結果データファイルを読み込めません！"}, OpenPost(kind, dat))
+    End Sub
+
+    <Fact>
+    Public Sub RecentFileAsksFirstWhenTheModelChanged()
+        Dim m As New ElMa2DMenu
+        m.Show()
+        UFileB(1) = DataFile("cap.dat")
+        KdataChange = 1
+        Assert.Equal(1, Boxes(Sub() m.UseFileB1.PerformClick(), DialogResult.No).Count)
+        Assert.Empty(Application.OpenForms.OfType(Of AnalDat6)())
+        KdataChange = 0
+        m.Close()
     End Sub
 
     <Fact>

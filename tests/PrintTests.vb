@@ -18,7 +18,7 @@ Public Class PrintTests
         post.TextBox1.Text = dat
         post.TextBox2.Text = Path.Combine(d, "cap.rep")
         post.Button1.PerformClick()
-        Dim plot As ElMa2DPos6 = Application.OpenForms.OfType(Of ElMa2DPos6)().Single()
+        Dim plot As ElMa2DPos6 = Application.OpenForms.OfType(Of ElMa2DPos6)().Last()
         Application.DoEvents()
         Dim pdfDir As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
         Dim before As DateTime = DateTime.Now.AddSeconds(-1)

@@ -6,6 +6,15 @@ Imports System.Reflection
 
 ''' <summary>Helpers shared by the tests: closing the program's message boxes, test files.</summary>
 Friend Module TestUtil
+    ''' <summary>Texts that Boxes types, in order, into the input boxes (InputBox) it meets; Nothing cancels one.</summary>
+    Friend Inputs As New Queue(Of String)
+
+    ''' <summary>Raises a mouse event (MouseDown, MouseMove, MouseUp) of button b at (x, y) on control c.</summary>
+    Friend Sub Mouse(ByVal c As Control, ByVal ev As String, ByVal x As Single, ByVal y As Single, Optional ByVal b As MouseButtons = MouseButtons.Left)
+        GetType(Control).GetMethod("On" & ev, BindingFlags.NonPublic Or BindingFlags.Instance) _
+            .Invoke(c, {New MouseEventArgs(b, 1, CInt(x), CInt(y), 0)})
+    End Sub
+
     ''' <summary>Path of a file shipped under tests/data.</summary>
     Friend Function DataFile(ByVal name As String) As String
         Return Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "data", name)
@@ -44,6 +53,14 @@ Friend Module TestUtil
                                         Next
                                     Next
                                     f.Close()
+                                    Return
+                                End If
+                                ' An input box: a plain Form with one text box.
+                                f = open.FirstOrDefault(Function(x) x.GetType() Is GetType(Form) AndAlso x.Controls.OfType(Of TextBox)().Any())
+                                If f IsNot Nothing AndAlso Inputs.Count > 0 Then
+                                    Dim t As String = Inputs.Dequeue()
+                                    If t IsNot Nothing Then f.Controls.OfType(Of TextBox)().First().Text = t
+                                    f.BeginInvoke(New Action(AddressOf CType(If(t Is Nothing, f.CancelButton, f.AcceptButton), Button).PerformClick))
                                     Return
                                 End If
                                 ' A file dialog: accept the name the program proposed.
