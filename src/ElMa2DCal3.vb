@@ -130,13 +130,13 @@ Public Class ElMa2DCal3
             If b2 = 0 Then
                 theta = 0
             ElseIf b2 > 0 Then
-                theta = 1.570796F
+                theta = Hpai
             Else
-                theta = -1.570796F
+                theta = -Hpai
             End If
         Else
             theta = Math.Atan(b2 / b1)
-            If b1 < 0 Then theta = theta + 3.141593F
+            If b1 < 0 Then theta = theta + Pai
         End If
     End Sub
 
@@ -163,7 +163,7 @@ Public Class ElMa2DCal3
             kmatc = NumMat(ie)
             Qabs = DataMat(kmatc, 2)
             If Qabs > 0 Then
-                C = 6.283185F * Cycle * Qabs
+                C = Dpai * Cycle * Qabs
                 For i1 = 1 To 8
                     it = NNelem(ie, i1)
                     ip = Kcomp(it)
@@ -404,7 +404,7 @@ Public Class ElMa2DCal3
                 Call JacobElem(ie, nz, are)
                 Coeff = are * WeightG(i) * WeightG(j)
                 ' Axisymmetric runs (Ntype 4) weight by 2πr at the Gauss point.
-                If Ntype = 4 Then Coeff = Coeff * 6.283185F * XG(nz)
+                If Ntype = 4 Then Coeff = Coeff * Dpai * XG(nz)
                 ' For the magnetic kinds the coefficient is read from the curve at each Gauss
                 ' point, and KindField 2 uses its reciprocal. Materials flagged in Kmag take 1
                 ' over the environment's Rmyu(KMenv, 0) instead.
@@ -467,7 +467,7 @@ Public Class ElMa2DCal3
         kmati = NumMat(ie)
         ' DataMat(kmati, 1) must be nonzero here.
         ac = 1 / DataMat(kmati, 1)
-        C = 6.283185F * Cycle * DataMat(kmati, 2)
+        C = Dpai * Cycle * DataMat(kmati, 2)
 
         '.... Gauss quadrature
 
@@ -480,7 +480,7 @@ Public Class ElMa2DCal3
                 Call ShapeFunc(s, t)
                 Call JacobElem(ie, kg, are)
                 Coeff = are * WeightG(i1In) * WeightG(j)
-                If Ntype = 4 Then Coeff = Coeff * 6.283185F * XG(kg)
+                If Ntype = 4 Then Coeff = Coeff * Dpai * XG(kg)
 
                 For i1 = 1 To 8
                     C1 = C * Shape(i1) * Coeff
@@ -542,7 +542,7 @@ Public Class ElMa2DCal3
                 Call ShapeFunc(s, t)
                 Call JacobElem(ie, ic, are)
                 Coeff = are * WeightG(i) * WeightG(j)
-                If Ntype = 4 Then Coeff = Coeff * 6.283185F * XG(ic)
+                If Ntype = 4 Then Coeff = Coeff * Dpai * XG(ic)
                 e1x = 0
                 e1 = 0
                 For it = 1 To 8
@@ -592,7 +592,7 @@ Public Class ElMa2DCal3
                 Call JacobElem(ie, nz, ic)
                 cw = ic * WeightG(i) * WeightG(j)
                 dasum = dasum + cw
-                If Ntype = 4 Then Ak = 6.283185F * XG(nz)
+                If Ntype = 4 Then Ak = Dpai * XG(nz)
                 ' Dividing by σ·cw turns (J·dA)² into J²·dA/σ.
                 dtw = Ak / (Om * cw)
                 Re = coeff * TGb(nz) * cw
@@ -632,7 +632,7 @@ Public Class ElMa2DCal3
                 Call ShapeFunc(s, t)
                 Call JacobElem(ie, ic, [is])
                 Coeff = [is] * WeightG(i1In) * WeightG(j)
-                If Ntype = 4 Then Coeff = Coeff * 6.283185F * XG(ic)
+                If Ntype = 4 Then Coeff = Coeff * Dpai * XG(ic)
                 de = 0
                 ed = 0
                 For i1 = 1 To 8
@@ -900,7 +900,7 @@ Public Class ElMa2DCal3
                 Call JacobElem(ie, nz, ic)
                 Coeff = ic * WeightG(i) * WeightG(j)
                 dasum = dasum + Coeff
-                If Ntype = 4 Then Ak = 6.283185F * XG(nz)
+                If Ntype = 4 Then Ak = Dpai * XG(nz)
                 cn1 = TGb(nz) * Coeff
                 cn2 = -TG(nz) * Coeff
                 dep = dep + cn1 * Ak
@@ -1010,7 +1010,7 @@ Public Class ElMa2DCal3
         Dim ac, du As Double
         Dim i, kc, kmat, ie As Integer
         Dim dasum, dep, depb As Double
-        ac = 6.283185F * Cycle
+        ac = Dpai * Cycle
         Application.DoEvents()
         kc = 0
         For ie = 1 To Nelem
@@ -1706,7 +1706,7 @@ Public Class ElMa2DCal3
             If Ntype = 2 Then
                 Tf(Lcomp(id)) = Tf(Lcomp(id)) + QelecP(ic)
             Else
-                za = 6.283185F * X(ip)
+                za = Dpai * X(ip)
                 Tf(Lcomp(id)) = Tf(Lcomp(id)) + za * QelecP(ic)
             End If
         Next ic
@@ -1756,7 +1756,7 @@ Public Class ElMa2DCal3
                     ' Taken before the 2πr factor, so RIe is the source integrated over the
                     ' cross-section, i.e. the applied current in the eddy case.
                     If KindField = 3 Then RIe(kmat) = RIe(kmat) + dte * et
-                    If Ntype = 4 Then et = et * 6.283185F * XG(kg)
+                    If Ntype = 4 Then et = et * Dpai * XG(kg)
                     For [is] = 1 To 8
                         Qq([is]) = Qq([is]) + dte * Shape([is]) * et
                     Next [is]
@@ -1802,7 +1802,7 @@ Public Class ElMa2DCal3
                             Call ShapeFunc(s, t)
                             Call JacobElem(ie, kg, ak)
                             et = ak * WeightG(i) * WeightG(j)
-                            If Ntype = 4 Then et = et * 6.283185F * XG(kg)
+                            If Ntype = 4 Then et = et * Dpai * XG(kg)
 
                             For [is] = 1 To 8
                                 ' With dte = DataMat(,2) and des = DataMat(,3), each node gets the
@@ -2490,7 +2490,7 @@ Public Class ElMa2DCal3
             x2 = x2 + Ds(i) * YE(i)
         Next i
         dj = Math.Sqrt(x1 ^ 2 + x2 ^ 2) * WeightG(ig)
-        If Ntype = 4 Then dj = dj * 6.283185F * rw
+        If Ntype = 4 Then dj = dj * Dpai * rw
     End Sub
 
     ''' <summary>

@@ -400,13 +400,13 @@ Jump1:
           If Rx > 0 Then
             Angle(ip) = Atan(Ry / Rx)
           Else
-            Angle(ip) = 3.1415929794311523 + Atan(Ry / Rx)
+            Angle(ip) = Pai + Atan(Ry / Rx)
           End If
         Else
           If Ry >= 0 Then
-            Angle(ip) = 1.570796F
+            Angle(ip) = Hpai
           Else
-            Angle(ip) = -1.570796F
+            Angle(ip) = -Hpai
           End If
         End If
 
