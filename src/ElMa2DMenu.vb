@@ -301,8 +301,8 @@ Public Class ElMa2DMenu
             ' KindPost selects which of the four post-processing modes the shared ElMa2DPost form
             ' runs.
             KindPost = 1
-            Dim Elma2DCal As New ElMa2DPost
-            Elma2DCal.Show()
+            Dim Elma2DPost As New ElMa2DPost
+            Elma2DPost.Show()
         End If
     End Sub
 
@@ -311,8 +311,8 @@ Public Class ElMa2DMenu
         DataStoreCheck(kcheck)
         If kcheck <> 7 Then
             KindPost = 2
-            Dim Elma2DCal As New ElMa2DPost
-            Elma2DCal.Show()
+            Dim Elma2DPost As New ElMa2DPost
+            Elma2DPost.Show()
         End If
     End Sub
 
@@ -321,8 +321,8 @@ Public Class ElMa2DMenu
         DataStoreCheck(kcheck)
         If kcheck <> 7 Then
             KindPost = 3
-            Dim Elma2DCal As New ElMa2DPost
-            Elma2DCal.Show()
+            Dim Elma2DPost As New ElMa2DPost
+            Elma2DPost.Show()
         End If
     End Sub
 
@@ -331,8 +331,8 @@ Public Class ElMa2DMenu
         DataStoreCheck(kcheck)
         If kcheck <> 7 Then
             KindPost = 4
-            Dim Elma2DCal As New ElMa2DPost
-            Elma2DCal.Show()
+            Dim Elma2DPost As New ElMa2DPost
+            Elma2DPost.Show()
         End If
     End Sub
 

@@ -780,7 +780,7 @@ Jump:
     End If
   End Sub
 
-  Private Sub ElMaFL2DPos6_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+  Private Sub ElMa2DPos6_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
     ' Tu must be sized before CfileInput1U writes indices 1..2*Npoint.
     ReDim Xmouse(2), Ymouse(2), Tu(2 * Npoint)
     If Kscreen = 0 Then
