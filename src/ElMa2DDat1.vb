@@ -161,8 +161,8 @@ Public Class ElMa2DDat1
 
 
         '-------------------------------------------------
-        If ElMa2DCom.KindField = CInt(1) Or ElMa2DCom.KindField = CInt(2) Then
-            KNMdiv = CInt(1)
+        If ElMa2DCom.KindField = 1 Or ElMa2DCom.KindField = 2 Then
+            KNMdiv = 1
             For J = 1 To Nmatb
                 NMdivb(J) = ElMa2DCom.NMdiv(J)
                 If ElMa2DCom.NMdiv(J) > KNMdiv Then KNMdiv = ElMa2DCom.NMdiv(J)
@@ -284,11 +284,11 @@ Public Class ElMa2DDat1
 
         ' A count whose field the dialog hides is forced to 0. Kind 1 hides the load field, and
         ' kind 3 hides both the flux and load fields.
-        If ElMa2DCom.KindField = CInt(1) Then
-            ElMa2DCom.NelecP = CInt(0)
-        ElseIf ElMa2DCom.KindField = CInt(3) Then
-            ElMa2DCom.Nflux = CInt(0)
-            ElMa2DCom.NelecP = CInt(0)
+        If ElMa2DCom.KindField = 1 Then
+            ElMa2DCom.NelecP = 0
+        ElseIf ElMa2DCom.KindField = 3 Then
+            ElMa2DCom.Nflux = 0
+            ElMa2DCom.NelecP = 0
         End If
         If ElMa2DCom.Nboundb <> ElMa2DCom.Nbound Or ElMa2DCom.Nfluxb <> ElMa2DCom.Nflux Or ElMa2DCom.NelecPb <> ElMa2DCom.NelecP Then
             ElMa2DCom.KdataChange = 1
@@ -306,7 +306,7 @@ Public Class ElMa2DDat1
         If Kindb <> ElMa2DCom.KindField Or KindBoundb <> ElMa2DCom.KindBound Then
             ElMa2DCom.KdataChange = 1
         End If
-        ElMa2DCom.Ngaus = CInt(3)
+        ElMa2DCom.Ngaus = 3
         ' Resizing must run before the baselines below are overwritten, because each DatSet
         ' routine copies the old row counts. A smaller count never reallocates, so larger arrays
         ' stay as they are.
@@ -424,7 +424,7 @@ Public Class ElMa2DDat1
 
                 Label9.Text = "流束ｑ 固定境界の辺の数（数値0は不要）"
                 ' add 2004/09/03
-                If ElMa2DCom.Ntype = CInt(2) Then
+                If ElMa2DCom.Ntype = 2 Then
                     Label6.Text = "Ａz固定･非固定の節点数"
                     Label17.Visible = False
                 Else
@@ -444,7 +444,7 @@ Public Class ElMa2DDat1
             Case 3
                 RadioButton4.Checked = True
                 ' add 2004/09/03
-                If ElMa2DCom.Ntype = CInt(2) Then
+                If ElMa2DCom.Ntype = 2 Then
                     Label6.Text = "Ａz固定･非固定の節点数"
                     Label17.Visible = False
                 Else
@@ -485,8 +485,8 @@ Public Class ElMa2DDat1
         ' every material.
         If ElMa2DCom.KindField <> 0 Then
             ElMa2DCom.KindField = 0
-            ElMa2DCom.Ndim = CInt(1)
-            ElMa2DCom.Mprop = CInt(2)
+            ElMa2DCom.Ndim = 1
+            ElMa2DCom.Mprop = 2
             ReDim ElMa2DCom.DataMat(ElMa2DCom.Nmat, ElMa2DCom.Mprop)
             Label6.Text = "電位固定･非固定の節点数"
             Label9.Text = "電束固定境界の辺の数（数値0は不要）"
@@ -506,8 +506,8 @@ Public Class ElMa2DDat1
     Private Sub RadioButton2_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton2.Click
         If ElMa2DCom.KindField <> 1 Then
             ElMa2DCom.KindField = 1           ' 静磁界(電流なし)
-            ElMa2DCom.Ndim = CInt(1)
-            ElMa2DCom.Mprop = CInt(1)
+            ElMa2DCom.Ndim = 1
+            ElMa2DCom.Mprop = 1
             ' The curve arrays restart with width 1 and every NMdiv at 0.
             ReDim ElMa2DCom.NMdiv(ElMa2DCom.Nmat)
             ReDim ElMa2DCom.DataMat(ElMa2DCom.Nmat, ElMa2DCom.Mprop)
@@ -530,8 +530,8 @@ Public Class ElMa2DDat1
     Private Sub RadioButton3_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton3.Click
         If ElMa2DCom.KindField <> 2 Then
             ElMa2DCom.KindField = 2          ' 静磁界(電流あり)
-            ElMa2DCom.Ndim = CInt(1)
-            ElMa2DCom.Mprop = CInt(3)
+            ElMa2DCom.Ndim = 1
+            ElMa2DCom.Mprop = 3
             ReDim ElMa2DCom.NMdiv(ElMa2DCom.Nmat)
             ReDim ElMa2DCom.DataMat(ElMa2DCom.Nmat, ElMa2DCom.Mprop)
             ReDim ElMa2DCom.BMat(ElMa2DCom.Nmat, 1)
@@ -540,7 +540,7 @@ Public Class ElMa2DDat1
             Label9.Text = "流束ｑ 固定境界の辺の数（数値0は不要）"
 
             ' add 2004/09/03
-            If ElMa2DCom.Ntype = CInt(2) Then
+            If ElMa2DCom.Ntype = 2 Then
                 Label6.Text = "Ａz固定･非固定の節点数"
                 Label17.Visible = False
             Else
@@ -563,15 +563,15 @@ Public Class ElMa2DDat1
     Private Sub RadioButton4_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles RadioButton4.Click
         If ElMa2DCom.KindField <> 3 Then
             ElMa2DCom.KindField = 3          '準定常電磁界(渦電流)
-            ElMa2DCom.Ndim = CInt(2)
-            ElMa2DCom.Mprop = CInt(3)
+            ElMa2DCom.Ndim = 2
+            ElMa2DCom.Mprop = 3
             ReDim ElMa2DCom.DataMat(ElMa2DCom.Nmat, ElMa2DCom.Mprop)
             ' Kind 3 allows only automatic boundaries (see RadioButton6_Click).
             ElMa2DCom.KindBound = 0
             RadioButton5.Checked = True
 
             ' add 2004/09/03
-            If ElMa2DCom.Ntype = CInt(2) Then
+            If ElMa2DCom.Ntype = 2 Then
                 Label6.Text = "Ａz固定･非固定の節点数"
                 Label17.Visible = False
             Else
