@@ -30,7 +30,7 @@ Public Class ElMa2DDat2
     ''' </summary>
     Private Sub BDatDisp()
         Dim I As Integer
-        Dim CName0, CName, CName2 As String
+        Dim CName0, CName2 As String
         Dim Dt As System.Data.DataTable = New System.Data.DataTable
         '
         Select Case KindField   '物理量の種類による場合分け
@@ -54,8 +54,7 @@ Public Class ElMa2DDat2
                     CName0 = "Ａp拘束"
                     CName2 = "Ａp値"
                     Label1.Text = "Ａp固定･非固定の節点の入力"
-                    CName = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
-                    Label2.Text = CName
+                    Label2.Text = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
                 End If
         End Select
         Label3.Text = "［拘束区分］0:非固定、1:固定"
@@ -253,7 +252,7 @@ Public Class ElMa2DDat2
     ''' </summary>
     Private Sub EDatDisp()
         '要素データの表示
-        Dim I, J, Code, NumMt As Integer
+        Dim I, J, NumMt As Integer
         Dim CName As String
         Dim Dt As System.Data.DataTable = New System.Data.DataTable
         '
@@ -286,8 +285,7 @@ Public Class ElMa2DDat2
                     Case Else
                         ' Grid column J holds node order J - 1. For example, column 2 is NNelem(I,
                         ' 1).
-                        Code = J - 1
-                        CName = Str(NNelem(I, Code))
+                        CName = Str(NNelem(I, J - 1))
                 End Select
                 dr(J) = CName
             Next J

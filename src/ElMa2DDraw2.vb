@@ -20,7 +20,7 @@ Public Class ElMa2DDraw2
     '-----------------------------------------------------------------------------------------------------
     Private Sub BDatDisp()
         '-----------------------------------------------------------------------------------------------------
-        Dim ss1, ss2, ss3 As String
+        Dim ss1, ss3 As String
         ' Fills the grid with the fixed-potential entries listed in KDset, plus one empty row for
         ' a new entry. Columns are table index, node number, fixed flag (0 free, 1 fixed) and
         ' value.
@@ -50,8 +50,7 @@ Public Class ElMa2DDraw2
                     ss1 = "Ａp拘束"
                     ss3 = "Ａp値"
                     Label1.Text = "Ａp固定･非固定の節点の入力"
-                    ss2 = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
-                    Label2.Text = ss2
+                    Label2.Text = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
                 End If
         End Select
         '---------
@@ -95,7 +94,7 @@ Public Class ElMa2DDraw2
     '-----------------------------------------------------------------------------------------------------
     Private Sub BDatDispS()
         '-----------------------------------------------------------------------------------------------------
-        Dim ss1, ss2, ss3 As String
+        Dim ss1, ss3 As String
         ' In bulk mode there is one row with only the flag and the value, and it is applied to
         ' every selected node. BDatStoreS therefore reads column 0 as the flag and column 1 as the
         ' value.
@@ -124,8 +123,7 @@ Public Class ElMa2DDraw2
                     ss1 = "Ａp拘束"
                     ss3 = "Ａp値"
                     Label1.Text = "Ａp固定･非固定の節点の入力"
-                    ss2 = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
-                    Label2.Text = ss2
+                    Label2.Text = "Ａp：面に垂直方向(Z軸左周り円周方向)のﾍﾞｸﾄﾙﾎﾟﾃﾝｼｬﾙ"
                 End If
         End Select
         '---------
