@@ -529,7 +529,7 @@ Public Class ElMa2DPos1
 
   Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel
     Dim pcx, pcy, height, width As Integer
-    Dim Dx, ratio As Single
+    Dim ratio As Single
 
     If e.Delta <> 0 Then
       pcx = e.X - Xmove
@@ -548,10 +548,8 @@ Public Class ElMa2DPos1
       End If
       DrawRatio = ratio * DrawRatio
 
-      Dx = e.X - ratio * pcx
-      Xmove = Dx
-      Dx = e.Y - ratio * pcy
-      Ymove = Dx
+      Xmove = e.X - ratio * pcx
+      Ymove = e.Y - ratio * pcy
       width = DrawRatio * PicImage.Width
       height = DrawRatio * PicImage.Height
 

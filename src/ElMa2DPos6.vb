@@ -22,7 +22,7 @@ Public Class ElMa2DPos6
 
   Private Sub CfileInput1U(ByVal fxx As String)
     Dim sRead As New System.IO.StreamReader(fxx)
-    Dim sLine, BufArr(), BufTui, BufTvi As String
+    Dim sLine, BufArr() As String
     Dim ip, nt1, nt2 As Integer
 
     ' The file must contain this marker line; a file that ends without it is closed and refused.
@@ -42,10 +42,8 @@ Public Class ElMa2DPos6
       ' second.
       nt2 = ip * 2
       nt1 = nt2 - 1
-      BufTui = BufArr(2)
-      BufTvi = BufArr(3)
-      Tu(nt1) = CSng(BufTui)
-      Tu(nt2) = CSng(BufTvi)
+      Tu(nt1) = CSng(BufArr(2))
+      Tu(nt2) = CSng(BufArr(3))
     Next ip
     sRead.Close()
   End Sub
@@ -347,7 +345,7 @@ Jump1:
   Private Sub VectorCalc(ByVal k1 As Integer, ByVal k2 As Integer, ByRef vecmax As Single, ByRef vxmax As Single, ByRef vxmin As Single, ByRef vymax As Single, ByRef vymin As Single)
     Dim ie, ip, ir1 As Integer
     Dim Rx, Ry, Rr As Single
-    Dim pow, flg1 As Integer
+    Dim j1, flg1 As Integer
 
     vecmax = 0
     flg1 = 0
@@ -362,9 +360,9 @@ Jump1:
     For ie = k1 To k2
       If KdrawElem(ie) <= 0 Then GoTo Jump2
 
-      For pow = 1 To 8
+      For j1 = 1 To 8
 
-        ip = NNelem(ie, pow)
+        ip = NNelem(ie, j1)
         ir1 = 2 * ip
         ' A nonzero Vector marks a node already handled by an earlier element, so shared nodes are
         ' counted once; a node with a zero vector is simply recomputed.
@@ -412,14 +410,14 @@ Jump1:
 
         If Rr > vecmax Then vecmax = Rr
 Jump1:
-      Next pow
+      Next j1
 Jump2:
     Next ie
   End Sub
 
   Private Sub VectorDraw(ByRef gr As Graphics, ByVal icheck As Integer, ByVal k1 As Integer, ByVal k2 As Integer, ByVal slen As Single, ByVal vecmax As Single)
-    Dim ie, j1, j2, pow, i0 As Integer
-    Dim Rx1, Ry1, Rx2, Ry2, Rx3, Ry3, Rcos, Rsin, Factor As Single
+    Dim ie, j1, j2, ip As Integer
+    Dim Rx1, Ry1, Rx2, Ry2, Rx3, Ry3, Factor As Single
     Dim Theta, dTheta, slenr, aa, as1 As Single
     Dim Pen As Pen
 
@@ -438,18 +436,17 @@ Jump2:
       If KdrawElem(ie) <= 0 Then GoTo Jump
       For j1 = 1 To 8
         ' A node shared by several drawn elements is drawn once per element, on the same spot.
-        pow = NNelem(ie, j1)
-        i0 = 2 * (pow - 1)
+        ip = NNelem(ie, j1)
 
-        If Vector(pow) <= 0 Then GoTo Jump1
-        Rx1 = X(pow)
-        Ry1 = Y(pow)
+        If Vector(ip) <= 0 Then GoTo Jump1
+        Rx1 = X(ip)
+        Ry1 = Y(ip)
         Rx3 = Rx1
         Ry3 = Ry1
         XYCalc2(icheck, Rx3, Ry3)
 
-        slenr = Factor * Vector(pow)
-        Theta = Angle(pow)
+        slenr = Factor * Vector(ip)
+        Theta = Angle(ip)
         Rx1 = Rx1 + slenr * Cos(Theta)
         Ry1 = Ry1 + slenr * Sin(Theta)
         Rx2 = Rx1
@@ -466,9 +463,8 @@ Jump2:
           Else
             dTheta = Theta - aa
           End If
-          Rcos = Rx1 + as1 * Cos(dTheta)
-          Rsin = Ry1 + as1 * Sin(dTheta)
-          Rx3 = Rcos : Ry3 = Rsin
+          Rx3 = Rx1 + as1 * Cos(dTheta)
+          Ry3 = Ry1 + as1 * Sin(dTheta)
           XYCalc2(icheck, Rx3, Ry3)
           gr.DrawLine(Pen, Rx2, Ry2, Rx3, Ry3)
         Next j2
@@ -716,7 +712,7 @@ Jump:
 
   Private Sub PictureBox1_MouseWheel(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles PictureBox1.MouseWheel
     Dim pcx, pcy, height, width As Integer
-    Dim Dx, ratio As Single
+    Dim ratio As Single
 
     If e.Delta <> 0 Then
       pcx = e.X - Xmove
@@ -738,10 +734,8 @@ Jump:
       ' Zoom about the cursor: new offset = e.X - ratio*(e.X - Xmove) keeps the bitmap point under
       ' the cursor fixed. With DrawRatio 1, Xmove 0 and e.X 200, ratio 1.1 gives Xmove -20, and
       ' (200+20)/1.1 = 200.
-      Dx = e.X - ratio * pcx
-      Xmove = Dx
-      Dx = e.Y - ratio * pcy
-      Ymove = Dx
+      Xmove = e.X - ratio * pcx
+      Ymove = e.Y - ratio * pcy
       width = DrawRatio * PicImage.Width
       height = DrawRatio * PicImage.Height
 
@@ -760,10 +754,8 @@ Jump:
     Dim brs As Brush = New SolidBrush(Color.Black)
     gr.DrawString(Title, fnt, brs, 20, 20)
     gr.DrawString(LabBuf, fnt1, brs, 20, 40)
-    Dim KText As String
     If Kaxis > 0 Then
-      KText = "    ＜右直角回転で表示＞"
-      gr.DrawString(KText, fnt1, brs, 20, 60)
+      gr.DrawString("    ＜右直角回転で表示＞", fnt1, brs, 20, 60)
     End If
 
 
