@@ -209,11 +209,11 @@ Module ElMa2DCom
     Public Sub BoundDupCheck(ByRef nd As Integer)
 
         Dim i, k, ll, nsum As Integer
-        Dim file() As Integer
+        Dim Kdup() As Integer
         Dim kbufI(), jbufI() As Integer
         Dim vbuf() As Single
 
-        ReDim file(Nbound)
+        ReDim Kdup(Nbound)
         ' Entries with the same node in Nrest are merged into the first one. A later duplicate
         ' with nonzero Jrest overwrites Jrest and Vrest, so the last constrained duplicate wins. A
         ' duplicate with Jrest=0 leaves them unchanged.
@@ -221,11 +221,11 @@ Module ElMa2DCom
         For i = 1 To Nbound - 1
             ' Entries already marked as duplicates are not used as a base, so each group is merged
             ' into its first member once.
-            If file(i) = 0 Then
+            If Kdup(i) = 0 Then
                 For k = i + 1 To Nbound
                     If Nrest(i) = Nrest(k) Then
                         nd = nd + 1
-                        file(k) = -1
+                        Kdup(k) = -1
                         If Jrest(k) <> 0 Then
                             Jrest(i) = Jrest(k)
                             Vrest(i) = Vrest(k)
@@ -247,7 +247,7 @@ Module ElMa2DCom
             ReDim Nrest(nsum), Jrest(nsum), Vrest(nsum)
             nsum = 0
             For i = 1 To Nbound
-                If file(i) = 0 Then
+                If Kdup(i) = 0 Then
                     nsum = nsum + 1
                     Nrest(nsum) = kbufI(i)
                     Jrest(nsum) = jbufI(i)
@@ -1465,19 +1465,19 @@ Module ElMa2DCom
     Public Sub FDatDupCheck(ByRef nd As Integer)
 
         Dim i, k, ll, nsum As Integer
-        Dim file() As Integer, kbufI() As Integer
+        Dim Kdup() As Integer, kbufI() As Integer
         Dim qbuf() As Single
 
-        ReDim file(NelecP)
+        ReDim Kdup(NelecP)
         ' Charges or currents on the same node are merged into the first entry. The last
         ' duplicate's QelecP replaces the value instead of being added to it.
         nd = 0
         For i = 1 To NelecP - 1
-            If file(i) = 0 Then
+            If Kdup(i) = 0 Then
                 For k = i + 1 To NelecP
                     If KelecP(i) = KelecP(k) Then
                         nd = nd + 1
-                        file(k) = -1
+                        Kdup(k) = -1
                         QelecP(i) = QelecP(k)
                     End If
                 Next
@@ -1494,7 +1494,7 @@ Module ElMa2DCom
             ReDim KelecP(nsum), QelecP(nsum)
             nsum = 0
             For i = 1 To NelecP
-                If file(i) = 0 Then
+                If Kdup(i) = 0 Then
                     nsum = nsum + 1
                     KelecP(nsum) = kbufI(i)
                     QelecP(nsum) = qbuf(i)
@@ -1523,19 +1523,19 @@ Module ElMa2DCom
     Public Sub FluxDupCheck(ByRef nd As Integer)
 
         Dim i, k, ll, nsum, j As Integer
-        Dim file() As Integer, kbufI(,) As Integer
+        Dim Kdup() As Integer, kbufI(,) As Integer
         Dim qbuf() As Single
 
-        ReDim file(Nflux)
+        ReDim Kdup(Nflux)
         ' Flux sides count as duplicates when their first node matches. The other two nodes of the
         ' first entry are kept, and the last duplicate's Pnorm wins.
         nd = 0
         For i = 1 To Nflux - 1
-            If file(i) = 0 Then
+            If Kdup(i) = 0 Then
                 For k = i + 1 To Nflux
                     If Kpflux(i, 1) = Kpflux(k, 1) Then
                         nd = nd + 1
-                        file(k) = -1
+                        Kdup(k) = -1
                         Pnorm(i) = Pnorm(k)
                     End If
                 Next
@@ -1553,7 +1553,7 @@ Module ElMa2DCom
             ReDim Kpflux(nsum, 3), Pnorm(nsum)
             nsum = 0
             For i = 1 To Nflux
-                If file(i) = 0 Then
+                If Kdup(i) = 0 Then
                     nsum = nsum + 1
                     For j = 1 To 3
                         Kpflux(nsum, j) = kbufI(i, j)

@@ -138,7 +138,7 @@ Public Class ElMa2DDat1
         ' The DataMat copy assumes Mprop is unchanged since DataMat was last sized. The radio
         ' handlers change Mprop and ReDim DataMat in the same step.
         Dim Datmatb(Nmatb, ElMa2DCom.Mprop) As Single
-        Dim DataMatb(,) As Single
+        Dim BMatb(,) As Single
     Dim NMdivb(Nmatb) As Integer
 
 
@@ -169,12 +169,12 @@ Public Class ElMa2DDat1
             Next J
             ' Datmatb is reused for the Rmyu rows because the DataMat copy above is already done.
             ReDim Datmatb(Nmatb, KNMdiv)
-            ReDim DataMatb(Nmatb, KNMdiv)
+            ReDim BMatb(Nmatb, KNMdiv)
 
             For J = 1 To Nmatb
                 For I = 0 To ElMa2DCom.NMdiv(J)
                     Datmatb(J, I) = ElMa2DCom.Rmyu(J, I)
-                    DataMatb(J, I) = ElMa2DCom.BMat(J, I)
+                    BMatb(J, I) = ElMa2DCom.BMat(J, I)
                 Next I
             Next J
 
@@ -188,7 +188,7 @@ Public Class ElMa2DDat1
                 ElMa2DCom.NMdiv(J) = NMdivb(J)
                 For I = 0 To ElMa2DCom.NMdiv(J)
                     ElMa2DCom.Rmyu(J, I) = Datmatb(J, I)
-                    ElMa2DCom.BMat(J, I) = DataMatb(J, I)
+                    ElMa2DCom.BMat(J, I) = BMatb(J, I)
                 Next I
             Next J
         End If
