@@ -549,10 +549,10 @@ Public Class ElMa2DCal3
                     e1x = e1x + Shape(it) * ub(it)
                     e1 = e1 + Shape(it) * vb(it)
                 Next it
-                fxt = rjb * e1x * Coeff
-                fyt = rjb * e1 * Coeff
-                fy = fy + fxt
-                fx = fx - fyt
+                fyt = rjb * e1x * Coeff
+                fxt = rjb * e1 * Coeff
+                fy = fy + fyt
+                fx = fx - fxt
             Next j
         Next i
     End Sub
@@ -916,7 +916,7 @@ Public Class ElMa2DCal3
     Private Sub ForceCalc()
         Dim cm As String
         Dim W As Double
-        Dim He, Fo As Single
+        Dim Fo As Single
         Dim ie, ic, kmat As Integer
         Dim hx, hy As Double
         If Ntype = 2 Then
@@ -931,12 +931,11 @@ Public Class ElMa2DCal3
             If Fo = 0 Then GoTo 850
             hx = 0
             hy = 0
-            He = DataMat(kmat, 1)
             Application.DoEvents()
             ic = 0
             For ie = 1 To Nelem
                 If NumMat(ie) <> kmat Then GoTo 840
-                Call ElemMatrixF(ie, hx, hy, He)
+                Call ElemMatrixF(ie, hx, hy, Fo)
                 If ic < 99 Then
                     ic = ic + 1
                 Else
