@@ -559,7 +559,7 @@ Public Class ElMa2DCal3
 
     ''' <summary>
     ''' Per-element eddy totals at each Gauss point: current as J times the weighted area, and loss
-    ''' as J²·dA/σ. Both are multiplied by 2πr when axisymmetric; Ak stays 1 for planar runs, giving
+    ''' as J²·dA/σ. The loss is multiplied by 2πr when axisymmetric; Ak stays 1 for planar runs, giving
     ''' values per unit thickness. dasum gets the plain area.
     ''' </summary>
     Private Sub ElemMatrixI(ByVal ie As Integer, ByVal coeff As Double, ByRef dasum As Double)

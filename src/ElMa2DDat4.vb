@@ -193,7 +193,7 @@ Public Class ElMa2DDat4
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         Call MDatStore(KSmat)
-        ' Data for the last material is stored before returning to the menu.
+        ' Data for the last material is stored before returning to ElMa2DDat1.
         If KSmat = Nmat Then
             Dim EMDATN As New ElMa2DDat1
             Call EMDATN.Show()

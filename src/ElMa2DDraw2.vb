@@ -700,7 +700,7 @@ BCont1:
             Call ElMa2DCom.FDatDupCheck(kZ)
             Exit Sub
         End If
-        '-------------  Remove data from Boundary table  --------
+        '-------------  Remove data from load table  --------
         For i = 1 To ElMa2DCom.Npoint
             If (ElMa2DCom.KAppPoint(i) > 0) Then
                 For m = 1 To ElMa2DCom.NelecP

@@ -38,7 +38,7 @@ Public Class ElMa2DPost
             Case Else
                 NL = 5
         End Select
-        ' Six lines are added after the marker for KindField 3, seven otherwise.
+        ' Seven lines are added after the marker for KindField 3, six otherwise.
         For Row = 1 To NL + 1
             buf = DataRead.ReadLine
             CalcRes = CalcRes & Cr & buf
