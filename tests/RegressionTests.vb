@@ -1,7 +1,7 @@
 Imports System.Collections.Generic
 
-''' <summary>The six slips of issue 11, each run on the model that showed it.</summary>
-Public Class SlipTests
+''' <summary>Faults once found in the solver, the data check and the post-processing, each run on the model that showed it.</summary>
+Public Class RegressionTests
     ''' <summary>Copies data file name into a new folder, with the text from replaced by too.</summary>
     Private Shared Function Model(ByVal name As String, Optional ByVal from As String = "", Optional ByVal too As String = "") As String
         Dim dat As String = Path.Combine(TempDir(), name)
