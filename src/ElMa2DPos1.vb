@@ -592,7 +592,13 @@ Public Class ElMa2DPos1
     Elem2DPrep()
     ScreenSet()
 
-    CfileInput1U(Fy)
+    Try
+      CfileInput1U(Fy)
+    Catch
+      MsgBox("結果データファイルを読み込めません！", MsgBoxStyle.OkOnly, "ファイルエラー")
+      Me.Close()
+      Exit Sub
+    End Try
     RadioButton1.Text = Vname(1)
     RadioButton2.Text = Vname(2)
 

@@ -69,8 +69,9 @@ Public Class MenuTests
         Assert.Equal(0.5, t(7)(0), 4)
     End Sub
 
-    ''' <summary>A report without its marker lines (here a copy of the data file) is refused by each post job.</summary>
+    ''' <summary>A report without its marker lines (here a copy of the data file) is refused by each post job, and no plot stays open.</summary>
     <Theory>
+    <InlineData(1)>
     <InlineData(2)>
     <InlineData(3)>
     <InlineData(4)>
@@ -79,6 +80,7 @@ Public Class MenuTests
         File.Copy(DataFile("cap.dat"), dat)
         File.Copy(dat, Path.ChangeExtension(dat, ".rep"))
         Assert.Equal({"ファイルエラー|結果データファイルを読み込めません！"}, OpenPost(kind, dat))
+        Assert.DoesNotContain(Application.OpenForms.OfType(Of ElMa2DPos1)(), Function(f) f.Visible)
     End Sub
 
     <Fact>
