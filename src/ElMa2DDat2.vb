@@ -1312,16 +1312,32 @@ Public Class ElMa2DDat2
 
     Private Sub DataGrid1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGrid1.KeyDown
         'キーダウンイベントの処理
-        If (e.Modifiers And Keys.Control) = Keys.Control AndAlso e.KeyCode = Keys.V AndAlso Button5.Enabled Then
-            ' Ctrl+V takes the same path as the paste button, and only where that button is
-            ' offered: the segment-count table has none, since PasteTreat handles the material
-            ' table there.
-            PasteTreat()
-        End If
         ' Any key, or a mouse release below, marks the table as changed, so Set nearly always
         ' stores it.
         KdataChange = 1
         Kchange = 1
+    End Sub
+
+    Private Sub DataGrid1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles DataGrid1.KeyPress
+        ' Ctrl+V is known by its character, which keeps Ctrl even where the key event has lost
+        ' it. The cell editor that the key may have opened, holding the raw clipboard text, is
+        ' closed unstored and the grid takes the focus back; then the key takes the same path as
+        ' the paste button, and only where that button is offered: the segment-count table has
+        ' none, since PasteTreat handles the material table there.
+        If e.KeyChar = Chr(22) Then
+            DataGrid1.CancelEdit()
+            DataGrid1.Focus()
+            If Button5.Enabled Then PasteTreat()
+        End If
+    End Sub
+
+    Private Sub DataGrid1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGrid1.KeyUp
+        ' The grid gets the release of V only after Ctrl+V gave it the focus back; the cell
+        ' editor that the release opens again is closed the same way.
+        If e.KeyCode = Keys.V Then
+            DataGrid1.CancelEdit()
+            DataGrid1.Focus()
+        End If
     End Sub
 
     Private Sub DataGrid1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseUp

@@ -239,12 +239,27 @@ Public Class ElMa2DDat4
     End Sub
 
     Private Sub DataGrid1_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGrid1.KeyDown
-        If (e.Modifiers And Keys.Control) = Keys.Control AndAlso (e.KeyCode = Keys.V) Then
-            PasteTreat()
-        End If
         ' Any key press, not only a real edit, marks the data as changed.
         KdataChange = 1
 
+    End Sub
+
+    Private Sub DataGrid1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles DataGrid1.KeyPress
+        ' Ctrl+V, as in ElMa2DDat2: the cell editor that the key may have opened is closed
+        ' unstored and the grid takes the focus back.
+        If e.KeyChar = Chr(22) Then
+            DataGrid1.CancelEdit()
+            DataGrid1.Focus()
+            PasteTreat()
+        End If
+    End Sub
+
+    Private Sub DataGrid1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles DataGrid1.KeyUp
+        ' As in ElMa2DDat2: the cell editor that the release of Ctrl+V's V opens is closed.
+        If e.KeyCode = Keys.V Then
+            DataGrid1.CancelEdit()
+            DataGrid1.Focus()
+        End If
     End Sub
 
     Private Sub DataGrid1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles DataGrid1.MouseUp

@@ -33,16 +33,50 @@ Public Class DataEntryTests
             .Invoke(f, {f.DataGrid1, New KeyEventArgs(k)})
     End Sub
 
+    ''' <summary>
+    ''' Ctrl+V as the grid gets it under Mono when Ctrl is let go quickly: V down (which opens the
+    ''' cell editor), its character Chr(22), V up.
+    ''' </summary>
+    Private Shared Sub CtrlV(ByVal g As DataGridView)
+        For Each m As Integer() In {New Integer() {&H100, Keys.V}, New Integer() {&H102, 22}, New Integer() {&H101, Keys.V}}
+            GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance) _
+                .Invoke(g, {Message.Create(g.Handle, m(0), New IntPtr(m(1)), IntPtr.Zero)})
+        Next
+    End Sub
+
     <Fact>
     Public Sub CtrlVLeavesTheSegmentCountTableAlone()
         Dim f As ElMa2DDat2 = Open("bh2.dat", 2)
         Dim mu As Single = DataMat(1, 1)
         Clipboard.SetText("7")
         f.DataGrid1.CurrentCell = f.DataGrid1(1, 0)
-        Key(f, Keys.Control Or Keys.V)
+        CtrlV(f.DataGrid1)
         Assert.Equal(mu, DataMat(1, 1))
         Assert.Equal("物性区分数", f.DataGrid1.Columns(1).HeaderText)
+        Assert.False(f.DataGrid1.IsCurrentCellInEditMode)
         f.Close()
+    End Sub
+
+    ''' <summary>Ctrl+V in the node table and in the permeability curve pastes once and leaves no cell editor open.</summary>
+    <Fact>
+    Public Sub CtrlVPastesAsTheButtonDoes()
+        Dim f As ElMa2DDat2 = Open("cap.dat", 1)
+        Clipboard.SetText("3" & vbTab & "4" & vbCrLf)
+        f.DataGrid1.CurrentCell = f.DataGrid1(1, 12)
+        CtrlV(f.DataGrid1)
+        Assert.Equal({3.0F, 4.0F}, {X(13), Y(13)})
+        Assert.False(f.DataGrid1.IsCurrentCellInEditMode)
+        f.Close()
+        DfileInputU(DataFile("bh2.dat"))
+        Dim d4 As New ElMa2DDat4
+        d4.Show()
+        Clipboard.SetText("5" & vbTab & "2")
+        d4.DataGrid1.CurrentCell = d4.DataGrid1(1, 0)
+        CtrlV(d4.DataGrid1)
+        Assert.False(d4.DataGrid1.IsCurrentCellInEditMode)
+        d4.Button1.PerformClick()
+        Assert.Equal({5.0F, 2.0F}, {BMat(1, 0), Rmyu(1, 0)})
+        d4.Close()
     End Sub
 
     <Fact>
